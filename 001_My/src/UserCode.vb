@@ -2,7 +2,7 @@ Option Compare Text
 Imports shebaobiandong.Public
 Imports Foxtable
 
-Public Module UserCode
+Partial Public Module UserCode
     Public Sub MainTableChanged()
         '主表切换时执行的代码
         If MainTable.Name = "业务处理" Then

@@ -4,7 +4,7 @@ Imports System.Math
 Imports Foxtable
 Imports Foxtable.Util
 
-Public Module UserCode
+Partial Public Module UserCode
 
 
     Public sub  AFAILgozjd5wmTe3b (ByVal e As Foxtable.FormEventArgs )

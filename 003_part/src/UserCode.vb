@@ -1,6 +1,6 @@
 Imports Foxtable
 
-Public Module UserCode
+Partial Public Module UserCode
 
     Public Sub Az7p0g2ucIxbWyKue(ByVal e As Foxtable.RibbonButtonEventArgs)
         Tables("业务处理").AddNew()
