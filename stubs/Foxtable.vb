@@ -44,6 +44,7 @@ Public Class Table
     End Function
 
     Public Shadows Function AddNew() As Row
+        RemoveFilter()
         AddNew = New Row With {.Data = Data.Rows.Add()}
         Position = Count - 1
     End Function

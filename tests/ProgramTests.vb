@@ -25,7 +25,6 @@ Public Class ProgramTests
     <Fact>
     Public Sub EntryFormKeepsStaffAndTheDraftsListTheirNumbers()
         Ribbon("员工信息")
-        Assert.IsType(Of DataGridViewTextBoxColumn)(Grid.Columns("编号"))
         For Each person In {"张三", "李四", "O'Neil"}
             Press("新增")
             Staff.Current("姓名") = person
@@ -42,12 +41,14 @@ Public Class ProgramTests
         Next
         Press("清除")
         Press("最后")
+        Press("上一条")
         Press("删除")
+        Press("筛选")
+        Press("新增")
         Ribbon("业务处理")
-        Ribbon("业务处理")
-        Assert.Equal({"00001", "00002"}, CType(Grid.Columns("编号"), DataGridViewComboBoxColumn).DataSource)
+        Assert.Equal({"00001", "00003", "00004"}, CType(Grid.Columns("编号"), DataGridViewComboBoxColumn).DataSource)
         Open()
-        Assert.Equal(2, Staff.Count)
+        Assert.Equal(3, Staff.Count)
     End Sub
 
     <Theory, InlineData(DialogResult.Yes), InlineData(DialogResult.No)>

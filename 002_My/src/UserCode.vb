@@ -20,9 +20,7 @@ Tables("员工信息").Position-=1
 '新增记录
 Tables("员工信息").AddNew
 Dim tit as string 
-' AddNew runs first, so the count includes the new row: with 4 rows before adding, the new record
-' gets "00005".
-tit=Format(Tables("员工信息").Rows.Count,"00000")
+tit=Format(DataTables("员工信息").Rows.Max(Function(r) Val(r("编号") & ""))+1,"00000")
 Tables("员工信息").Current("编号")=tit
 
     End Sub
@@ -40,7 +38,7 @@ Tables("员工信息").Position=Tables("员工信息").Rows.Count-1
 
     Public sub  ArYKe4h4AVVFE8cD5 (ByVal e As Foxtable.ControlEventArgs )
 '删除记录
-Tables("员工信息").Current.Delete
+Tables("员工信息").Current?.Delete
     End Sub
 
     Public sub  Ax1kTCSn6uMBn3M1J (ByVal e As Foxtable.ControlEventArgs )

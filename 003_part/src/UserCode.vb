@@ -16,7 +16,7 @@ Partial Public Module UserCode
     End Sub
 
     Public Sub AmHTq3Ml9ntUsSYR0(ByVal e As Foxtable.RibbonButtonEventArgs)
-        Tables("业务处理").Current.Delete()
+        Tables("业务处理").Current?.Delete()
     End Sub
     Public Sub AyCaXueYWRQ5WhcLf(ByVal e As Foxtable.RibbonButtonEventArgs)
         '把所有业务处理表数据写入历史表
