@@ -7,16 +7,16 @@ Imports Foxtable.Util
 Partial Public Module UserCode
 
 
-    Public sub  AFAILgozjd5wmTe3b (ByVal e As Foxtable.FormEventArgs )
+    Public Sub EntryFormClosed(ByVal e As Foxtable.FormEventArgs)
 Tables("员工信息").Save
     End Sub
 
-    Public sub  AAuSTkgEjFeqMPMA9 (ByVal e As Foxtable.ControlEventArgs )
+    Public Sub PreviousRecord(ByVal e As Foxtable.ControlEventArgs)
 '向前翻一页
 Tables("员工信息").Position-=1
     End Sub
 
-    Public sub  AmKz0PTy2lAoGpD9e (ByVal e As Foxtable.ControlEventArgs )
+    Public Sub NewRecord(ByVal e As Foxtable.ControlEventArgs)
 '新增记录
 Tables("员工信息").AddNew
 Dim tit as string 
@@ -25,23 +25,23 @@ Tables("员工信息").Current("编号")=tit
 
     End Sub
 
-    Public sub  AzuhHKD6gGIMXJdOO (ByVal e As Foxtable.ControlEventArgs )
+    Public Sub NextRecord(ByVal e As Foxtable.ControlEventArgs)
 '向后翻一页
 Tables("员工信息").Position+=1
 
     End Sub
 
-    Public sub  A1BlFBip02MF4rnEf (ByVal e As Foxtable.ControlEventArgs )
+    Public Sub LastRecord(ByVal e As Foxtable.ControlEventArgs)
 '到最后一页
 Tables("员工信息").Position=Tables("员工信息").Rows.Count-1
     End Sub
 
-    Public sub  ArYKe4h4AVVFE8cD5 (ByVal e As Foxtable.ControlEventArgs )
+    Public Sub DeleteRecord(ByVal e As Foxtable.ControlEventArgs)
 '删除记录
 Tables("员工信息").Current?.Delete
     End Sub
 
-    Public sub  Ax1kTCSn6uMBn3M1J (ByVal e As Foxtable.ControlEventArgs )
+    Public Sub FilterRecords(ByVal e As Foxtable.ControlEventArgs)
 '对员工信息表进行筛选
 Dim TextBox as object
 TextBox=e.Form.Controls("TextBox10")
@@ -53,7 +53,7 @@ Tables("员工信息").Filter=("姓名 like '%"& kw &"%'or 单位 like '%"& kw &
 end if
     End Sub
 
-    Public sub  AdB4om6TG1Z2OdEYy (ByVal e As Foxtable.ControlEventArgs )
+    Public Sub ClearFilter(ByVal e As Foxtable.ControlEventArgs)
 '清除筛选条件
 Tables("员工信息").Filter=""
     End Sub

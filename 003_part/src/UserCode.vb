@@ -2,23 +2,23 @@ Imports Foxtable
 
 Partial Public Module UserCode
 
-    Public Sub Az7p0g2ucIxbWyKue(ByVal e As Foxtable.RibbonButtonEventArgs)
+    Public Sub NewDraft(ByVal e As Foxtable.RibbonButtonEventArgs)
         Tables("业务处理").AddNew()
     End Sub
 
-    Public Sub ANnBunoH4JQJB5IdY(ByVal e As Foxtable.RibbonButtonEventArgs)
+    Public Sub ShowStaff(ByVal e As Foxtable.RibbonButtonEventArgs)
         MainTable = Tables("员工信息")
         Forms("录入").Open(Int32.MaxValue, Int32.MaxValue)
     End Sub
 
-    Public Sub AchI3y1DkH8Etcv92(ByVal e As Foxtable.RibbonButtonEventArgs)
+    Public Sub ShowDrafts(ByVal e As Foxtable.RibbonButtonEventArgs)
         MainTable = Tables("业务处理")
     End Sub
 
-    Public Sub AmHTq3Ml9ntUsSYR0(ByVal e As Foxtable.RibbonButtonEventArgs)
+    Public Sub DeleteDraft(ByVal e As Foxtable.RibbonButtonEventArgs)
         Tables("业务处理").Current?.Delete()
     End Sub
-    Public Sub AyCaXueYWRQ5WhcLf(ByVal e As Foxtable.RibbonButtonEventArgs)
+    Public Sub ArchiveAndPrint(ByVal e As Foxtable.RibbonButtonEventArgs)
         '把所有业务处理表数据写入历史表
 
 

@@ -20,22 +20,22 @@ Namespace My
             Dim panel As New FlowLayoutPanel With {.Dock = DockStyle.Fill}
             entry.Controls.AddRange({panel, New TextBox With {.Name = "TextBox10", .Dock = DockStyle.Top}})
             For Each b In New Dictionary(Of String, Action(Of ControlEventArgs)) From {
-                {"上一条", AddressOf AAuSTkgEjFeqMPMA9}, {"下一条", AddressOf AzuhHKD6gGIMXJdOO},
-                {"最后", AddressOf A1BlFBip02MF4rnEf}, {"新增", AddressOf AmKz0PTy2lAoGpD9e},
-                {"删除", AddressOf ArYKe4h4AVVFE8cD5}, {"筛选", AddressOf Ax1kTCSn6uMBn3M1J},
-                {"清除", AddressOf AdB4om6TG1Z2OdEYy}}
+                {"上一条", AddressOf PreviousRecord}, {"下一条", AddressOf NextRecord},
+                {"最后", AddressOf LastRecord}, {"新增", AddressOf NewRecord},
+                {"删除", AddressOf DeleteRecord}, {"筛选", AddressOf FilterRecords},
+                {"清除", AddressOf ClearFilter}}
                 Dim button As New Button With {.Name = b.Key, .Text = b.Key}
                 AddHandler button.Click, Sub() b.Value.Invoke(New ControlEventArgs With {.Form = entry})
                 panel.Controls.Add(button)
             Next
-            AddHandler entry.VisibleChanged, Sub() If Not entry.Visible Then AFAILgozjd5wmTe3b(New FormEventArgs With {.Form = entry})
+            AddHandler entry.VisibleChanged, Sub() If Not entry.Visible Then EntryFormClosed(New FormEventArgs With {.Form = entry})
             Foxtable.Forms("录入") = entry
 
             Dim ribbon As New ToolStrip
             For Each b In New Dictionary(Of String, Action(Of RibbonButtonEventArgs)) From {
-                {"新增", AddressOf Az7p0g2ucIxbWyKue}, {"删除", AddressOf AmHTq3Ml9ntUsSYR0},
-                {"员工信息", AddressOf ANnBunoH4JQJB5IdY}, {"业务处理", AddressOf AchI3y1DkH8Etcv92},
-                {"存档打印", AddressOf AyCaXueYWRQ5WhcLf}}
+                {"新增", AddressOf NewDraft}, {"删除", AddressOf DeleteDraft},
+                {"员工信息", AddressOf ShowStaff}, {"业务处理", AddressOf ShowDrafts},
+                {"存档打印", AddressOf ArchiveAndPrint}}
                 ribbon.Items.Add(b.Key, Nothing, Sub() b.Value.Invoke(New RibbonButtonEventArgs)).Name = b.Key
             Next
             MainForm = New Windows.Forms.Form With {.Text = "社保变动", .Width = 900, .Height = 500}
