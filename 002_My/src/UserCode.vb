@@ -19,9 +19,7 @@ Tables("员工信息").Position-=1
     Public Sub NewRecord(ByVal e As Foxtable.ControlEventArgs)
 '新增记录
 Tables("员工信息").AddNew
-Dim tit as string 
-tit=Format(DataTables("员工信息").Rows.Max(Function(r) Val(r("编号") & ""))+1,"00000")
-Tables("员工信息").Current("编号")=tit
+Tables("员工信息").Current("编号")=Format(DataTables("员工信息").Rows.Max(Function(r) Val(r("编号") & ""))+1,"00000")
 
     End Sub
 

@@ -36,7 +36,7 @@ Partial Public Module UserCode
             newRow("工伤基数") = r("工伤基数")
             newRow("公积金金额") = r("公积金金额")
         Next
-        Output.Show(CStr(Tables("业务处理").Rows.Count))
+        Output.Show(Tables("业务处理").Rows.Count)
         MessageBox.Show("本次存档记录: " & Tables("业务处理").Rows.Count & " 条, " & "  即将打印输出")
 
 
